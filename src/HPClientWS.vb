@@ -87,6 +87,7 @@ Public Function ProcessaXML(ByVal xml As String, ByVal metodo As String) As Stri
         Dim reader As New StreamReader(resposeStream)
 
         xml2 = reader.ReadToEnd()
+        webResponse.Close()
 
 
         Debug.Print(String.Format("[ClientWS.SendMessage] XML In: {0} ", xml2))
