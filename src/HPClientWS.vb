@@ -83,8 +83,8 @@ Public Function ProcessaXML(ByVal xml As String, ByVal metodo As String) As Stri
         ' holding the exception message.
         Dim webResponse As System.Net.HttpWebResponse = DirectCast(webRequest.GetResponse(), System.Net.HttpWebResponse)
 
-        Dim resposeStream As Stream = CType(webResponse, System.Net.HttpWebResponse).GetResponseStream()
-        Dim reader As New StreamReader(resposeStream)
+        Dim responseStream As Stream = webResponse.GetResponseStream()
+        Dim reader As New StreamReader(responseStream)
 
         xml2 = reader.ReadToEnd()
         webResponse.Close()
