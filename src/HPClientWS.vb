@@ -49,7 +49,6 @@ End Function
 ''' </summary>
 Public Function ProcessaXML(ByVal xml As String, ByVal metodo As String) As String
     Dim xml2 As String = ""
-    Dim strURL As String = Me.strURL
 
     Try
         If strURL.Trim = String.Empty Then Throw New Exception("Método não encontrado ou URL não definida.")
