@@ -120,8 +120,7 @@ Public Function GetByteArray(ByVal texto As String) As String
 
     byteSource = byteConverter.GetBytes(texto)
 
-    Dim strSource As String = Convert.ToBase64String(byteSource)
-    Return strSource
+    Return Convert.ToBase64String(byteSource)
 
 End Function
 
