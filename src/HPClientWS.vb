@@ -48,7 +48,7 @@ End Function
 ''' document, and a successful reply body is returned unparsed.
 ''' </summary>
 Public Function ProcessaXML(ByVal xml As String, ByVal metodo As String) As String
-    Dim xml2 As String = ""
+    Dim responseXml As String = ""
 
     Try
         If strURL.Trim = String.Empty Then Throw New Exception("Método não encontrado ou URL não definida.")
@@ -85,11 +85,11 @@ Public Function ProcessaXML(ByVal xml As String, ByVal metodo As String) As Stri
         Dim responseStream As Stream = webResponse.GetResponseStream()
         Dim reader As New StreamReader(responseStream)
 
-        xml2 = reader.ReadToEnd()
+        responseXml = reader.ReadToEnd()
         webResponse.Close()
 
 
-        Debug.Print(String.Format("[ClientWS.SendMessage] XML In: {0} ", xml2))
+        Debug.Print(String.Format("[ClientWS.SendMessage] XML In: {0} ", responseXml))
 
 
     Catch ex As Exception
@@ -103,11 +103,11 @@ Public Function ProcessaXML(ByVal xml As String, ByVal metodo As String) As Stri
         ' data.
         memStream.Position = 0
         xDoc.Load(memStream)
-        xml2 = xDoc.InnerXml
+        responseXml = xDoc.InnerXml
 
     End Try
 
-    Return xml2
+    Return responseXml
 
 End Function
 
